@@ -220,9 +220,9 @@ Public Class WorkPlanTask
     Public Sub insert()
         Dim sql As String
 
-        ' Text fields have single quotes doubled before they are embedded. Dates and booleans are
-        ' joined in using their default string form. The id column is left out, and id_ is not
-        ' updated after the insert.
+        ' Text fields have single quotes doubled before they are embedded. Dates are joined in
+        ' using their default string form, booleans as CInt (-1 or 0) as smsplan writes its flag.
+        ' The id column is left out, and id_ is not updated after the insert.
         sql = "insert into renrelix_task(classid,dpmid,zt,bt,wcsx,wcsj,apr,zrr,jlfz,zzdf,xq,ly,kzqk,ldyj,djsj,zjr,sms,nobt) values(" _
 & classid_ _
 & "," & dpmid_ _
@@ -240,8 +240,8 @@ Public Class WorkPlanTask
 & "','" & Replace(ldyj_, "'", "''") _
 & "','" & djsj_ _
 & "','" & Replace(zjr_, "'", "''") _
-& "'," & sms_ _
-& "," & nobt_ _
+& "'," & CInt(sms_) _
+& "," & CInt(nobt_) _
 & ")"
 
         ExecuteCommand(sql)
@@ -329,8 +329,8 @@ Public Class WorkPlanTask
 & "',ldyj='" & Replace(ldyj_, "'", "''") _
 & "',djsj='" & djsj_ _
 & "',zjr='" & Replace(zjr_, "'", "''") _
-& "',sms=" & sms_ _
-& ",nobt=" & nobt_ _
+& "',sms=" & CInt(sms_) _
+& ",nobt=" & CInt(nobt_) _
 & " where id=" & id_
 
         ExecuteCommand(sql)

@@ -124,7 +124,7 @@ Public Class smsplan
                 task_.Load(tid_)
                 rmobile = task_.Assignee  '只提醒负责人
                 '插入短信提醒
-                Dim sqlstring As String = "insert into gogo_task_reminder(tid,info,remindtime,ac) values(" & task_.Id & ",@info,'" & Now & "',@ac)"
+                Dim sqlstring As String = "insert into renrelix_task_reminder(tid,info,remindtime,ac) values(" & task_.Id & ",@info,'" & Now & "',@ac)"
                 ExecuteCommand(sqlstring, sqlparam("@info", nr_), sqlparam("@ac", task_.Assignee))
                 task_ = Nothing
             Case "备忘录"
@@ -156,7 +156,7 @@ Public Class smsplan
         Select Case type_
             Case "工作计划"
                 '如果是工作计划，根据计划登记的日期来确定
-                If DateDiff(DateInterval.Day, CDate(dbstring("select djsj from gogo_task where id=@id", sqlparam("@id", tid_))), today) > tasktxsx() Then Exit Sub  '超过了提前时间，不发送
+                If DateDiff(DateInterval.Day, CDate(dbstring("select djsj from renrelix_task where id=@id", sqlparam("@id", tid_))), today) > tasktxsx() Then Exit Sub  '超过了提前时间，不发送
             Case "备忘录"
                 '如果是备忘录，根据备忘录最后修改时间来确定
                 If DateDiff(DateInterval.Day, CDate(dbstring("select edittime from gogo_memorandum where id=@id", sqlparam("@id", tid_))), today) > bwltxsx() Then Exit Sub
