@@ -345,7 +345,7 @@ Public Class WorkPlanTask
             ' Counts calendar-day boundaries and ignores the time of day. For example, now 23:00
             ' on the 1st with the deadline 00:30 on the 2nd gives 1. An overdue task gives a
             ' negative value and falls through both branches.
-            Dim dd As Integer = DateDiff(DateInterval.Day, Now, wcsx_)
+            Dim dd As Integer = DateDiff(DateInterval.Day, Today, wcsx_.Date)
             Dim bt As String = bt_
             If nobt_ = True Then
                 bt = "编号" & id_

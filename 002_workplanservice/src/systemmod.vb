@@ -179,7 +179,7 @@ Public Module systemmod
         Try
             Dim text As String = Space(8192)
             If Sms_Receive("0", text) = 1 Then
-                For Each line As String In text.Split(Chr(0))(0).Split(vbLf)
+                For Each line As String In Trim(text.Split(Chr(0))(0)).Split(vbLf)
                     '序号|号码|时间|内容
                     Dim sms() As String = line.Split(New Char() {"|"c}, 4)
                     If sms.Length = 4 Then
