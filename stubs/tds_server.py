@@ -50,6 +50,10 @@ TOP = re.compile(r'^\s*select\s+top\s+\(?\s*(\d+)\s*\)?\s+', re.I)
 
 
 def translate(sql):
+    # T-SQL has no TRUE/FALSE literals (SQLite has): SQL Server takes them for column names.
+    bare = re.search(r'\b(true|false)\b', re.sub(r"'[^']*'", '', sql), re.I)
+    if bare:
+        raise sqlite3.OperationalError("Invalid column name '%s'." % bare.group(1))
     m = TOP.match(sql)
     if m:
         sql = 'select ' + sql[m.end():].rstrip().rstrip(';') + ' limit ' + m.group(1)

@@ -14,7 +14,7 @@ Public MustInherit Class ServiceTest
         For Each table As String In {"renrelix_task", "renrelix_task_reminder", "gogo_admin", "gogo_behavior", "gogo_memorandum", "gogo_smsplan", "renrelix_sms_send", "renrelix_sms_receive"}
             SqlHelper.ExecuteCommand("delete from " & table)
         Next
-        Settings("message_kg=1,mail_kg=1,txsjh=8,txsjm=30,smsjg=5000,resmsjg=10000,smssx=60,smsmode=0,txsx=3,tasktxsx=3,bwltxsx=3")
+        Settings("webname='效能管理系统',message_kg=1,mail_kg=1,txsjh=8,txsjm=30,smsjg=5000,resmsjg=10000,smssx=60,smsmode=0,txsx=3,tasktxsx=3,bwltxsx=3")
         Environment.SetEnvironmentVariable("SMS_STUB_PORT", "3")
         IO.File.WriteAllText(IO.Path.Combine(Dir, "sms_sent.txt"), "")
         IO.File.WriteAllText(IO.Path.Combine(Dir, "sms_inbox.txt"), "")
