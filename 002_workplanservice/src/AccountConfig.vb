@@ -16,10 +16,7 @@ Public Module AccountConfig
         End Using
     End Function
     Public Function dbcount_acc(ByVal sql As String) As Integer
-        Using con As New OleDbConnection(dblink_acc), cmd As New OleDbCommand(sql, con)
-            con.Open()
-            Return cmd.ExecuteScalar()
-        End Using
+        Return CInt(dbstring_acc(sql))
     End Function
     Public Sub dbcmd_acc(ByVal sql As String)
         Using con As New OleDbConnection(dblink_acc), cmd As New OleDbCommand(sql, con)
