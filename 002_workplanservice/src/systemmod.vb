@@ -237,12 +237,13 @@ Public Module systemmod
     Public Sub sendmail(ByVal address As String, ByVal subject As String, ByVal body As String, ByVal attachment As String)
         Try
             If mail_kg() = False Or Trim(address) = "" Then Exit Sub
-            Using mail As New Net.Mail.MailMessage(sysinfo("smtpfrom"), address, subject, body)
+            Dim server As DataRow = dbtable("select smtphost,smtpport,smtpuser,smtppwd,smtpfrom from renrelix_system_info where id=1").Rows(0)
+            Using mail As New Net.Mail.MailMessage(CStr(server("smtpfrom")), address, subject, body)
                 mail.SubjectEncoding = Text.Encoding.UTF8
                 mail.BodyEncoding = Text.Encoding.UTF8
                 If attachment <> "" Then mail.Attachments.Add(New Net.Mail.Attachment(attachment))
-                Dim smtp As New Net.Mail.SmtpClient(sysinfo("smtphost"), CInt(sysinfo("smtpport")))
-                smtp.Credentials = New Net.NetworkCredential(sysinfo("smtpuser"), sysinfo("smtppwd"))
+                Dim smtp As New Net.Mail.SmtpClient(CStr(server("smtphost")), CInt(server("smtpport")))
+                smtp.Credentials = New Net.NetworkCredential(CStr(server("smtpuser")), CStr(server("smtppwd")))
                 smtp.Send(mail)
             End Using
             log("提示", "邮件发送成功（" & address & "）", subject)
