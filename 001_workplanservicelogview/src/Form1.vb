@@ -29,13 +29,15 @@ Public Class Form1
             End If
             sqlstr += " order by id desc"
             gridview_databind(DataGridView1, sqlstr)
+            Me.Text = "程序日志查看器"
             formatshow()
             ' Cleared so a selected row does not hide the pink highlight.
             For Each row As DataGridViewRow In DataGridView1.SelectedRows
                 row.Selected = False
             Next
         Catch ex As Exception
-
+            ' The title tells that the rows shown are not this query's, until a query succeeds.
+            Me.Text = "程序日志查看器（日志读取失败：" & ex.Message & "）"
         End Try
     End Sub
 
