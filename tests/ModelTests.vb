@@ -71,4 +71,22 @@ Public Class ModelTests
         Assert.That(Rows("renrelix_sms_send") + Mails().Length, [Is].EqualTo(2), "with the switches off nothing more goes out")
         Assert.That(Rows("renrelix_task"), [Is].EqualTo(2))
     End Sub
+
+    <Test>
+    Public Sub ThreadedRemindAndSendLogTheirFailureAndTheServiceGoesOn()
+        Dim t As New WorkPlanTask With {.Title = "线程", .DueDate = Today.AddHours(18), .Assigner = "a1", .Assignee = "a1", .NotifySms = True, .RegisterTime = Now}
+        t.insert()
+        t.Load(SqlHelper.dbcount("select max(id) from renrelix_task"))
+        AvoidMinuteEdge()
+        Dim p As New smsplan With {.id = 5, .type = "工作计划", .tid = t.Id, .zq = "每天", .sj = Format(Now, "HH:mm"), .nr = "提醒", .qy = True}
+        AccountConfig.dbcmd_acc("update config set dbhost='127.0.0.1,1' where id=1")
+        t.Remind_Thread()
+        p.send_Thread()
+        ' Each thread waits out the connection timeout (15 s) before it fails.
+        For i As Integer = 1 To 250
+            If Logged("工作计划（编号" & t.Id & "）提醒失败") + Logged("短信计划（编号5）发送失败") = 2 Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.That(Logged("工作计划（编号" & t.Id & "）提醒失败") + Logged("短信计划（编号5）发送失败"), [Is].EqualTo(2))
+    End Sub
 End Class

@@ -43,14 +43,23 @@ Public Class ServiceFormTests
         Assert.That(SqlHelper.dbstring("select auto_service_time2 from renrelix_system_info where id=1"), [Is].Not.EqualTo(before))
         Assert.That({f.runtime.Text, f.smsmodeinfo.Text, f.smssxinfo.Text, f.Text, f.NotifyIcon1.Text}, [Is].EqualTo({"7点5分", "即时发送模式", "30分钟", "测试系统自动服务程序 V1.0", "测试系统自动服务程序"}))
         Assert.That(f.messagekg.Checked Or f.mailkg.Checked, [Is].False)
-        ' The offline check follows the mode switch, so an online modem turns the send timer back on.
-        Assert.That(f.sendbydb.Enabled, [Is].True)
+        ' Instant mode keeps the send timer off, though the modem is online.
+        Assert.That(f.sendbydb.Enabled Or Logged("短信缓存监测器被激活") > 1, [Is].False)
+        Assert.That(f.forreceivesms.Enabled)
         AccountConfig.dbcmd_acc("update config set dbhost='127.0.0.1,1' where id=1")
         f.rerunzt()
         Assert.That(f.ztinfo.Text, [Is].EqualTo("因数据库异常而停止运行"))
         Assert.That(f.autorun.Enabled, [Is].False)
         Assert.That(f.autorunzt.Text, [Is].EqualTo("运行"), "labels keep the state of the last good refresh")
         Assert.That(Logged("重新加载运行状态时发生错误"), [Is].EqualTo(1))
+        f.Dispose()
+        ' Started with the database down, the service shows it stopped and recovers on a refresh.
+        f = Start()
+        Assert.That(f.ztinfo.Text, [Is].EqualTo("因数据库异常而停止运行"))
+        Assert.That(Logged("读取软件版本时发生错误"), [Is].EqualTo(1))
+        AccountConfig.dbcmd_acc("update config set dbhost='localhost' where id=1")
+        f.rerunzt()
+        Assert.That(f.ztinfo.Text = "运行正常" And f.autorun.Enabled And f.smsmodeportinfo.Text = "3")
     End Sub
 
     <Test>

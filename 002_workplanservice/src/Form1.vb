@@ -6,8 +6,12 @@ Imports System.Threading
 Imports System.Data.SqlClient
 Public Class Form1
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        kernelid.Text = "软件版本：V" & kernel()
-        Me.Text = Me.Text & " V" & kernel()
+        Try
+            kernelid.Text = "软件版本：V" & kernel()
+            Me.Text = Me.Text & " V" & kernel()
+        Catch ex As Exception
+            systemmod.log("错误", "程序首次启动时读取软件版本时发生错误", ex.Message())
+        End Try
         reloadconfig()
         ' The modem flag is cleared before any modem use at startup.
         [lock] = False
@@ -133,7 +137,7 @@ Public Class Form1
                 smsmodeportinfo.Text = systemmod.smsmodeport()
                 smsmodeportinfo.ForeColor = System.Drawing.Color.Black
                 Button4.Enabled = True
-                If sendbydb.Enabled = False Then
+                If sendbydb.Enabled = False And smsmode() = smsmodemode.sendbydb Then
                     sendbydb.Enabled = True
                     systemmod.log("提示", "检测到短信猫在线，短信缓存监测器被激活", "")
                 End If
@@ -192,12 +196,15 @@ Public Class Form1
             Button2.Enabled = False
             Dim sqlconnstrfun As New SqlConnection(sqlconn)
             sqlconnstrfun.Open()
-            Dim sqlcmdFunc As New SqlCommand("select count(*) from renrelix_system_info", sqlconnstrfun)
-            ' Only reaching the table matters; the count itself is never used.
-            rows = sqlcmdFunc.ExecuteScalar()
-            sqlcmdFunc.Dispose()
-            sqlconnstrfun.Close()
-            sqlconnstrfun.Dispose()
+            Try
+                Dim sqlcmdFunc As New SqlCommand("select count(*) from renrelix_system_info", sqlconnstrfun)
+                ' Only reaching the table matters; the count itself is never used.
+                rows = sqlcmdFunc.ExecuteScalar()
+                sqlcmdFunc.Dispose()
+            Finally
+                sqlconnstrfun.Close()
+                sqlconnstrfun.Dispose()
+            End Try
             MessageBox.Show("数据连接成功。", "提醒", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Button2.Enabled = True
         Catch ex As Exception

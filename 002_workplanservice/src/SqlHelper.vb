@@ -12,18 +12,21 @@ Module SqlHelper
         Dim sdr As OleDbDataReader
         Dim dbhost, dbname, dbpwd, dbuser As String
         sdr = sqlcmd.ExecuteReader()
-        While sdr.Read()
-            dbhost = sdr("dbhost")
-            dbname = sdr("dbname")
-            dbuser = sdr("dbuser")
-            dbpwd = sdr("dbpwd")
-        End While
-        sqlcmd.Dispose()
-        sdr.Close()
-        sqlcon.Close()
-        sqlcmd.Dispose()
-        sdr.Dispose()
-        sqlcon.Dispose()
+        Try
+            While sdr.Read()
+                dbhost = sdr("dbhost")
+                dbname = sdr("dbname")
+                dbuser = sdr("dbuser")
+                dbpwd = sdr("dbpwd")
+            End While
+        Finally
+            sqlcmd.Dispose()
+            sdr.Close()
+            sqlcon.Close()
+            sqlcmd.Dispose()
+            sdr.Dispose()
+            sqlcon.Dispose()
+        End Try
         '.net sql server连接池,连接设置,Max Pool Size=512,Min Pool Size=5
         '  http://msdn.microsoft.com/zh-cn/library/8xx3tyca.aspx
         Return "data source=" & dbhost & ";initial catalog=" & dbname & ";user id=" & dbuser & ";password=" & dbpwd & ";Max Pool Size=512;Min Pool Size=5"
@@ -33,66 +36,84 @@ Module SqlHelper
         Dim sqlcon As New SqlClient.SqlConnection(SqlHelper.dblink)
         sqlcon.Open()
         Dim cmd As New SqlClient.SqlCommand(cmdsqlstr, sqlcon)
-        cmd.ExecuteNonQuery()
-        cmd.Dispose()
-        sqlcon.Close()
-        sqlcon.Dispose()
+        Try
+            cmd.ExecuteNonQuery()
+        Finally
+            cmd.Dispose()
+            sqlcon.Close()
+            sqlcon.Dispose()
+        End Try
     End Sub
     '执行带参数的数据库语句
     Sub ExecuteCommand(ByVal cmdsqlstr As String, ByVal ParamArray parameters() As SqlClient.SqlParameter)
         Dim sqlcon As New SqlClient.SqlConnection(SqlHelper.dblink)
         sqlcon.Open()
         Dim cmd As New SqlClient.SqlCommand(cmdsqlstr, sqlcon)
-        ' A SqlParameter can belong to one collection only, so each call needs fresh objects,
-        ' which sqlparam supplies.
-        cmd.Parameters.AddRange(parameters)
-        cmd.ExecuteNonQuery()
-        cmd.Dispose()
-        sqlcon.Close()
-        sqlcon.Dispose()
+        Try
+            ' A SqlParameter can belong to one collection only, so each call needs fresh objects,
+            ' which sqlparam supplies.
+            cmd.Parameters.AddRange(parameters)
+            cmd.ExecuteNonQuery()
+        Finally
+            cmd.Dispose()
+            sqlcon.Close()
+            sqlcon.Dispose()
+        End Try
     End Sub
     Function dbcount(ByVal sql As String) As Integer
         Dim sqlcon As New SqlClient.SqlConnection(SqlHelper.dblink)
         sqlcon.Open()
         Dim cmd As New SqlClient.SqlCommand(sql, sqlcon)
-        Dim i As Integer = cmd.ExecuteScalar()
-        cmd.Dispose()
-        sqlcon.Close()
-        sqlcon.Dispose()
-        Return i
+        Try
+            Dim i As Integer = cmd.ExecuteScalar()
+            Return i
+        Finally
+            cmd.Dispose()
+            sqlcon.Close()
+            sqlcon.Dispose()
+        End Try
     End Function
     Function dbcount(ByVal sql As String, ByVal ParamArray parameters() As SqlClient.SqlParameter) As Integer
         Dim sqlcon As New SqlClient.SqlConnection(SqlHelper.dblink)
         sqlcon.Open()
         Dim cmd As New SqlClient.SqlCommand(sql, sqlcon)
-        cmd.Parameters.AddRange(parameters)
-        Dim i As Integer = cmd.ExecuteScalar()
-        cmd.Dispose()
-        sqlcon.Close()
-        sqlcon.Dispose()
-        Return i
+        Try
+            cmd.Parameters.AddRange(parameters)
+            Dim i As Integer = cmd.ExecuteScalar()
+            Return i
+        Finally
+            cmd.Dispose()
+            sqlcon.Close()
+            sqlcon.Dispose()
+        End Try
     End Function
     Function dbstring(ByVal sql As String) As String
         Dim sqlcon As New SqlClient.SqlConnection(SqlHelper.dblink)
         sqlcon.Open()
         Dim cmd As New SqlClient.SqlCommand(sql, sqlcon)
-        Dim s As String = cmd.ExecuteScalar()
-        cmd.Dispose()
-        sqlcon.Close()
-        sqlcon.Dispose()
-        Return s
+        Try
+            Dim s As String = cmd.ExecuteScalar()
+            Return s
+        Finally
+            cmd.Dispose()
+            sqlcon.Close()
+            sqlcon.Dispose()
+        End Try
     End Function
     Function dbstring(ByVal sql As String, ByVal ParamArray parameters() As SqlClient.SqlParameter) As String
         Dim sqlcon As New SqlClient.SqlConnection(SqlHelper.dblink)
         sqlcon.Open()
         Dim cmd As New SqlClient.SqlCommand(sql, sqlcon)
-        cmd.Parameters.AddRange(parameters)
-        ' ExecuteScalar gives Nothing when no row matches, so callers get Nothing back.
-        Dim s As String = cmd.ExecuteScalar()
-        cmd.Dispose()
-        sqlcon.Close()
-        sqlcon.Dispose()
-        Return s
+        Try
+            cmd.Parameters.AddRange(parameters)
+            ' ExecuteScalar gives Nothing when no row matches, so callers get Nothing back.
+            Dim s As String = cmd.ExecuteScalar()
+            Return s
+        Finally
+            cmd.Dispose()
+            sqlcon.Close()
+            sqlcon.Dispose()
+        End Try
     End Function
     '生成字符串参数,空值按空字符串处理
     Function sqlparam(ByVal name As String, ByVal value As String) As SqlClient.SqlParameter

@@ -278,33 +278,35 @@ Public Class WorkPlanTask
         sql.Parameters.AddWithValue("@id", dbid)
         sql.Connection = conn
         Dim rd As SqlClient.SqlDataReader = sql.ExecuteReader()
-        rd.Read()
+        Try
+            rd.Read()
 
-        id_ = rd("id")
-        classid_ = rd("classid")
-        dpmid_ = rd("dpmid")
-        zt_ = rd("zt")
-        bt_ = rd("bt")
-        wcsx_ = rd("wcsx")
-        wcsj_ = rd("wcsj")
-        apr_ = rd("apr")
-        zrr_ = rd("zrr")
-        jlfz_ = rd("jlfz")
-        zzdf_ = rd("zzdf")
-        xq_ = rd("xq")
-        ly_ = rd("ly")
-        kzqk_ = rd("kzqk")
-        ldyj_ = rd("ldyj")
-        djsj_ = rd("djsj")
-        zjr_ = rd("zjr")
-        sms_ = rd("sms")
-        nobt_ = rd("nobt")
-
-        rd.Close()
-        conn.Close()
-        sql.Dispose()
-        rd.Dispose()
-        conn.Dispose()
+            id_ = rd("id")
+            classid_ = rd("classid")
+            dpmid_ = rd("dpmid")
+            zt_ = rd("zt")
+            bt_ = rd("bt")
+            wcsx_ = rd("wcsx")
+            wcsj_ = rd("wcsj")
+            apr_ = rd("apr")
+            zrr_ = rd("zrr")
+            jlfz_ = rd("jlfz")
+            zzdf_ = rd("zzdf")
+            xq_ = rd("xq")
+            ly_ = rd("ly")
+            kzqk_ = rd("kzqk")
+            ldyj_ = rd("ldyj")
+            djsj_ = rd("djsj")
+            zjr_ = rd("zjr")
+            sms_ = rd("sms")
+            nobt_ = rd("nobt")
+        Finally
+            rd.Close()
+            conn.Close()
+            sql.Dispose()
+            rd.Dispose()
+            conn.Dispose()
+        End Try
     End Sub
 
     '保存
@@ -379,9 +381,15 @@ Public Class WorkPlanTask
     '用线程执行的提醒
     Public Sub Remind_Thread()
         ' Returns at once without waiting for Remind to finish. As a background thread, it is cut
-        ' off if the process exits first. An exception thrown in Remind is not caught here, and an
-        ' unhandled thread exception ends the process.
-        Dim rd As New Threading.Thread(New Threading.ThreadStart(AddressOf Me.Remind))
+        ' off if the process exits first. An exception thrown in Remind is logged, as autotask
+        ' does, so that it does not end the process.
+        Dim rd As New Threading.Thread(Sub()
+                                           Try
+                                               Remind()
+                                           Catch ex As Exception
+                                               log("错误", "工作计划（编号" & id_ & "）提醒失败", ex.Message())
+                                           End Try
+                                       End Sub)
         rd.IsBackground = True
         rd.Start()
     End Sub

@@ -88,22 +88,24 @@ Public Class admin ''管理员类
         sqlcm.Connection = cn
         sqlcm.Parameters.AddWithValue("@ac", If(dbac, ""))
         rd = sqlcm.ExecuteReader
-        rd.Read()
-        ac = CStr(rd("ac"))
-        pwd = CStr(rd("pwd"))
-        jurisdictions = CStr(rd("jurisdictions"))
-        name = CStr(rd("name"))
-        tel = CStr(rd("tel"))
-        mailaddress = CStr(rd("mailaddress"))
-        about = CStr(rd("about"))
-        dpmid = CInt(rd("dpmid"))
-        qz = CInt(rd("qz"))
-        zw = CStr(rd("zw"))
-
-        rd.Close()
-        cn.Close()
-        sqlcm.Dispose()
-        rd.Dispose()
-        cn.Dispose()
+        Try
+            rd.Read()
+            ac = CStr(rd("ac"))
+            pwd = CStr(rd("pwd"))
+            jurisdictions = CStr(rd("jurisdictions"))
+            name = CStr(rd("name"))
+            tel = CStr(rd("tel"))
+            mailaddress = CStr(rd("mailaddress"))
+            about = CStr(rd("about"))
+            dpmid = CInt(rd("dpmid"))
+            qz = CInt(rd("qz"))
+            zw = CStr(rd("zw"))
+        Finally
+            rd.Close()
+            cn.Close()
+            sqlcm.Dispose()
+            rd.Dispose()
+            cn.Dispose()
+        End Try
     End Sub
 End Class

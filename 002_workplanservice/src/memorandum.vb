@@ -66,20 +66,23 @@ Public Class memorandum
         sqlcmd.Parameters.Add(sqlparam("@id", dbid))
         Dim sdr As SqlClient.SqlDataReader
         sdr = sqlcmd.ExecuteReader()
-        ' If no row has this id, Read returns False and the column reads below throw.
-        sdr.Read()
-        '-----------------------主要信息-------------
-        id_ = sdr("id")
-        bt_ = sdr("bt")
-        nr_ = sdr("nr")
-        edittime_ = sdr("edittime")
-        admin_ = sdr("admin")
-        '-----------------------结束-------------------
-        sdr.Close()
-        sqlcon.Close()
-        sqlcmd.Dispose()
-        sdr.Dispose()
-        sqlcon.Dispose()
+        Try
+            ' If no row has this id, Read returns False and the column reads below throw.
+            sdr.Read()
+            '-----------------------主要信息-------------
+            id_ = sdr("id")
+            bt_ = sdr("bt")
+            nr_ = sdr("nr")
+            edittime_ = sdr("edittime")
+            admin_ = sdr("admin")
+            '-----------------------结束-------------------
+        Finally
+            sdr.Close()
+            sqlcon.Close()
+            sqlcmd.Dispose()
+            sdr.Dispose()
+            sqlcon.Dispose()
+        End Try
     End Sub
     Sub save()
         ' admin is not written here, so the handler set at insert stays.

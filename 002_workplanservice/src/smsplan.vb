@@ -94,22 +94,25 @@ Public Class smsplan
         sqlcmd.Parameters.Add(sqlparam("@id", dbid))
         Dim sdr As SqlClient.SqlDataReader
         sdr = sqlcmd.ExecuteReader()
-        sdr.Read()
-        '-----------------------主要信息-------------
-        id_ = sdr("id")
-        type_ = sdr("type")
-        tid_ = sdr("tid")
-        zq_ = sdr("zq")
-        rq_ = sdr("rq")
-        sj_ = sdr("sj")
-        nr_ = sdr("nr")
-        qy_ = sdr("qy")
-        '-----------------------结束-------------------
-        sdr.Close()
-        sqlcon.Close()
-        sqlcmd.Dispose()
-        sdr.Dispose()
-        sqlcon.Dispose()
+        Try
+            sdr.Read()
+            '-----------------------主要信息-------------
+            id_ = sdr("id")
+            type_ = sdr("type")
+            tid_ = sdr("tid")
+            zq_ = sdr("zq")
+            rq_ = sdr("rq")
+            sj_ = sdr("sj")
+            nr_ = sdr("nr")
+            qy_ = sdr("qy")
+            '-----------------------结束-------------------
+        Finally
+            sdr.Close()
+            sqlcon.Close()
+            sqlcmd.Dispose()
+            sdr.Dispose()
+            sqlcon.Dispose()
+        End Try
     End Sub
     Sub save()
         Dim sqlstring As String = "update gogo_smsplan set type=@type,tid=@tid,zq=@zq,rq=@rq,sj=@sj,nr=@nr,qy=" & CInt(qy_) & " where id=" & id_
@@ -190,8 +193,15 @@ Public Class smsplan
     End Sub
     Sub send_Thread()
         ' On a background thread the caller returns at once, and the thread does not keep the
-        ' process alive at exit.
-        Dim newthread As New System.Threading.Thread(AddressOf Me.send)
+        ' process alive at exit. An exception thrown in send is logged, as autosmsplan does, so
+        ' that it does not end the process.
+        Dim newthread As New System.Threading.Thread(Sub()
+                                                         Try
+                                                             send()
+                                                         Catch ex As Exception
+                                                             log("错误", "短信计划（编号" & id_ & "）发送失败", ex.Message())
+                                                         End Try
+                                                     End Sub)
         newthread.IsBackground = True
         newthread.Start()
     End Sub
