@@ -80,13 +80,14 @@ Public Class ModelTests
         AvoidMinuteEdge()
         Dim p As New smsplan With {.id = 5, .type = "工作计划", .tid = t.Id, .zq = "每天", .sj = Format(Now, "HH:mm"), .nr = "提醒", .qy = True}
         AccountConfig.dbcmd_acc("update config set dbhost='127.0.0.1,1' where id=1")
+        Dim failures As Func(Of Integer) = Function() Logged("工作计划（编号" & t.Id & "）提醒失败") + Logged("短信计划（编号5）发送失败")
         t.Remind_Thread()
         p.send_Thread()
         ' Each thread waits out the connection timeout (15 s) before it fails.
         For i As Integer = 1 To 250
-            If Logged("工作计划（编号" & t.Id & "）提醒失败") + Logged("短信计划（编号5）发送失败") = 2 Then Exit For
+            If failures() = 2 Then Exit For
             Threading.Thread.Sleep(100)
         Next
-        Assert.That(Logged("工作计划（编号" & t.Id & "）提醒失败") + Logged("短信计划（编号5）发送失败"), [Is].EqualTo(2))
+        Assert.That(failures(), [Is].EqualTo(2))
     End Sub
 End Class
