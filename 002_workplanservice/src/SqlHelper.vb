@@ -20,7 +20,6 @@ Module SqlHelper
                 dbpwd = sdr("dbpwd")
             End While
         Finally
-            sqlcmd.Dispose()
             sdr.Close()
             sqlcon.Close()
             sqlcmd.Dispose()
@@ -65,8 +64,7 @@ Module SqlHelper
         sqlcon.Open()
         Dim cmd As New SqlClient.SqlCommand(sql, sqlcon)
         Try
-            Dim i As Integer = cmd.ExecuteScalar()
-            Return i
+            Return cmd.ExecuteScalar()
         Finally
             cmd.Dispose()
             sqlcon.Close()
@@ -79,8 +77,7 @@ Module SqlHelper
         Dim cmd As New SqlClient.SqlCommand(sql, sqlcon)
         Try
             cmd.Parameters.AddRange(parameters)
-            Dim i As Integer = cmd.ExecuteScalar()
-            Return i
+            Return cmd.ExecuteScalar()
         Finally
             cmd.Dispose()
             sqlcon.Close()
@@ -92,8 +89,7 @@ Module SqlHelper
         sqlcon.Open()
         Dim cmd As New SqlClient.SqlCommand(sql, sqlcon)
         Try
-            Dim s As String = cmd.ExecuteScalar()
-            Return s
+            Return cmd.ExecuteScalar()
         Finally
             cmd.Dispose()
             sqlcon.Close()
@@ -107,8 +103,7 @@ Module SqlHelper
         Try
             cmd.Parameters.AddRange(parameters)
             ' ExecuteScalar gives Nothing when no row matches, so callers get Nothing back.
-            Dim s As String = cmd.ExecuteScalar()
-            Return s
+            Return cmd.ExecuteScalar()
         Finally
             cmd.Dispose()
             sqlcon.Close()
