@@ -46,25 +46,24 @@ Public Class Form1
         End Try
     End Sub
     Sub jzfwzt()
-        Dim zt As Boolean = True
         If autorun.Enabled = False Then
             autorunzt.ForeColor = Color.Red
             autorunzt.Text = "停止"
-        ElseIf autorun.Enabled = zt Then
+        Else
             autorunzt.ForeColor = Color.Blue
             autorunzt.Text = "运行"
         End If
         If sendbydb.Enabled = False Then
             sendbydbzt.ForeColor = Color.Red
             sendbydbzt.Text = "停止"
-        ElseIf sendbydb.Enabled = zt Then
+        Else
             sendbydbzt.ForeColor = Color.Blue
             sendbydbzt.Text = "运行"
         End If
         If forreceivesms.Enabled = False Then
             forreceivesmszt.ForeColor = Color.Red
             forreceivesmszt.Text = "停止"
-        ElseIf forreceivesms.Enabled = zt Then
+        Else
             forreceivesmszt.ForeColor = Color.Blue
             forreceivesmszt.Text = "运行"
         End If
@@ -190,20 +189,19 @@ Public Class Form1
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         ' The test uses the values currently typed in, not the saved ones, so settings can be
         ' tried before saving.
-        Dim sqlconn As String = "data source=" & dbhost.Text & ";initial catalog=" & dbname.Text & ";user id=" & dbuser.Text & ";password=" & dbpwd.Text & ";Max Pool Size=512;Min Pool Size=5"
-        Dim rows As Integer
+        Dim sqlconnstr As String = "data source=" & dbhost.Text & ";initial catalog=" & dbname.Text & ";user id=" & dbuser.Text & ";password=" & dbpwd.Text & ";Max Pool Size=512;Min Pool Size=5"
         Try
             Button2.Enabled = False
-            Dim sqlconnstrfun As New SqlConnection(sqlconn)
-            sqlconnstrfun.Open()
+            Dim sqlcon As New SqlConnection(sqlconnstr)
+            sqlcon.Open()
             Try
-                Dim sqlcmdFunc As New SqlCommand("select count(*) from renrelix_system_info", sqlconnstrfun)
+                Dim sqlcmd As New SqlCommand("select count(*) from renrelix_system_info", sqlcon)
                 ' Only reaching the table matters; the count itself is never used.
-                rows = sqlcmdFunc.ExecuteScalar()
-                sqlcmdFunc.Dispose()
+                sqlcmd.ExecuteScalar()
+                sqlcmd.Dispose()
             Finally
-                sqlconnstrfun.Close()
-                sqlconnstrfun.Dispose()
+                sqlcon.Close()
+                sqlcon.Dispose()
             End Try
             MessageBox.Show("数据连接成功。", "提醒", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Button2.Enabled = True
@@ -266,14 +264,14 @@ Public Class Form1
             MessageBox.Show("内容与号码必须填写。", "提醒", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Else
             Try
-                Dim senstime, sendendtime As Date
+                Dim sendstarttime, sendendtime As Date
                 Dim sendhm As Integer
-                senstime = Now()
+                sendstarttime = Now()
                 SmsGateway.Sms_Send(Trim(testtel.Text), testnr.Text)
                 sendendtime = Now()
                 ' DateDiff counts whole seconds, so the time is truncated before scaling: a 2.9 s
                 ' send shows 2000 ms, and the suggested interval adds 2000 to give 4000 ms.
-                sendhm = DateDiff(DateInterval.Second, senstime, sendendtime) * 1000
+                sendhm = DateDiff(DateInterval.Second, sendstarttime, sendendtime) * 1000
                 MessageBox.Show("发送成功，耗时" & sendhm & "毫秒，建议发送间隔设置为" & sendhm + 2000 & "毫秒。", "提醒", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Catch ex As Exception
                 MessageBox.Show("发送失败，原因：" & ex.Message, "提醒", MessageBoxButtons.OK, MessageBoxIcon.Error)
