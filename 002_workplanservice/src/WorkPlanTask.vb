@@ -273,11 +273,11 @@ Public Class WorkPlanTask
         conn.Open()
 
         Dim sql_str As String = "select * from renrelix_task where id=@id"
-        Dim sql As New SqlClient.SqlCommand
-        sql.CommandText = sql_str
-        sql.Parameters.AddWithValue("@id", dbid)
-        sql.Connection = conn
-        Dim rd As SqlClient.SqlDataReader = sql.ExecuteReader()
+        Dim sqlcmd As New SqlClient.SqlCommand
+        sqlcmd.CommandText = sql_str
+        sqlcmd.Parameters.AddWithValue("@id", dbid)
+        sqlcmd.Connection = conn
+        Dim rd As SqlClient.SqlDataReader = sqlcmd.ExecuteReader()
         Try
             rd.Read()
 
@@ -303,7 +303,7 @@ Public Class WorkPlanTask
         Finally
             rd.Close()
             conn.Close()
-            sql.Dispose()
+            sqlcmd.Dispose()
             rd.Dispose()
             conn.Dispose()
         End Try
@@ -383,15 +383,15 @@ Public Class WorkPlanTask
         ' Returns at once without waiting for Remind to finish. As a background thread, it is cut
         ' off if the process exits first. An exception thrown in Remind is logged, as autotask
         ' does, so that it does not end the process.
-        Dim rd As New Threading.Thread(Sub()
-                                           Try
-                                               Remind()
-                                           Catch ex As Exception
-                                               log("错误", "工作计划（编号" & id_ & "）提醒失败", ex.Message())
-                                           End Try
-                                       End Sub)
-        rd.IsBackground = True
-        rd.Start()
+        Dim thread As New Threading.Thread(Sub()
+                                               Try
+                                                   Remind()
+                                               Catch ex As Exception
+                                                   log("错误", "工作计划（编号" & id_ & "）提醒失败", ex.Message())
+                                               End Try
+                                           End Sub)
+        thread.IsBackground = True
+        thread.Start()
     End Sub
 
 End Class

@@ -48,8 +48,8 @@ Public Class admin ''管理员类
         End Using
     End Function
     Public Function insert() As Boolean '新建管理员
-        Dim cont As Integer = CInt(RunSql("select count(*) from gogo_admin where ac=@p0", True, If(ac, "")))
-        If cont > 0 Then Return False
+        Dim count As Integer = CInt(RunSql("select count(*) from gogo_admin where ac=@p0", True, If(ac, "")))
+        If count > 0 Then Return False
 
         Dim sql As String = "insert into gogo_admin(ac,pwd,jurisdictions,name,tel,mailaddress,about,dpmid,qz,zw) values(@p0,@p1,@p2,@p3,@p4,@p5,@p6,@p7,@p8,@p9) "
         RunSql(sql, False, If(ac, ""), If(pwd, ""), If(jurisdictions, ""), If(name, ""), If(tel, ""), _
@@ -78,8 +78,7 @@ Public Class admin ''管理员类
         RunSql("delete from gogo_admin where ac=@p0", False, If(ac, ""))
     End Sub
     Public Sub load(ByVal dbac As String) '载入
-        Dim dblink1 As String = dblink()
-        Dim cn As New SqlClient.SqlConnection(dblink1)
+        Dim cn As New SqlClient.SqlConnection(dblink())
         cn.Open()
         Dim sql As String = "select * from gogo_admin where ac=@ac"
         Dim rd As SqlClient.SqlDataReader

@@ -120,12 +120,12 @@ Public Class smsplan
     End Sub
     '强制发送
     Sub compulsory_send()
-        Dim rmobile As String = ""
+        Dim ac As String = ""
         Select Case type_  '判断短信发给谁
             Case "工作计划"
                 Dim task_ As New WorkPlanTask
                 task_.Load(tid_)
-                rmobile = task_.Assignee  '只提醒负责人
+                ac = task_.Assignee  '只提醒负责人
                 '插入短信提醒
                 Dim sqlstring As String = "insert into renrelix_task_reminder(tid,info,remindtime,ac) values(" & task_.Id & ",@info,'" & Now & "',@ac)"
                 ExecuteCommand(sqlstring, sqlparam("@info", nr_), sqlparam("@ac", task_.Assignee))
@@ -133,17 +133,17 @@ Public Class smsplan
             Case "备忘录"
                 Dim memorandum_ As New memorandum
                 memorandum_.load(tid_)
-                rmobile = memorandum_.admin  '只提醒经办人
+                ac = memorandum_.admin  '只提醒经办人
                 memorandum_ = Nothing
         End Select
-        ' rmobile holds an account name, not a number. Nothing is sent unless it names an account
-        ' in gogo_admin, which supplies tel and mailaddress.
-        If dbcount("select count(*) from gogo_admin where ac=@ac", sqlparam("@ac", rmobile)) = 0 Then Exit Sub
-        Dim rr = New admin
-        rr.load(rmobile)
-        sendmessage(rr.tel, nr_, "系统", 0)
-        sendmail(rr.mailaddress, type_ & "提醒", nr_, "")
-        rr = Nothing
+        ' Nothing is sent unless ac names an account in gogo_admin, which supplies tel and
+        ' mailaddress.
+        If dbcount("select count(*) from gogo_admin where ac=@ac", sqlparam("@ac", ac)) = 0 Then Exit Sub
+        Dim adm As New admin
+        adm.load(ac)
+        sendmessage(adm.tel, nr_, "系统", 0)
+        sendmail(adm.mailaddress, type_ & "提醒", nr_, "")
+        adm = Nothing
     End Sub
     ''' <summary>
     ''' Sends only when enabled, checknow accepts sj, the lead window still holds and the period
