@@ -1,6 +1,3 @@
-Imports System.Math
-Imports System.Data.OleDb
-
 Public Class Form1
 
     Public Sub formatshow()
@@ -52,7 +49,7 @@ Public Class Form1
         redata()
     End Sub
 
-    Private Sub fortype_SelectedIndexChanged_1(sender As Object, e As EventArgs) Handles fortype.SelectedIndexChanged
+    Private Sub fortype_SelectedIndexChanged(sender As Object, e As EventArgs) Handles fortype.SelectedIndexChanged
         redata()
     End Sub
 

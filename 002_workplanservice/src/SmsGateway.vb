@@ -1,4 +1,3 @@
-Imports System.Runtime.InteropServices.Marshal
 Imports System.Runtime.InteropServices
 
 ''' <summary>
